@@ -1,0 +1,6 @@
+namespace LIQL.My {
+    class MyApplication : Microsoft.VisualBasic.ApplicationServices.ApplicationBase {
+        public MyApplication() {
+        }
+    }
+}
