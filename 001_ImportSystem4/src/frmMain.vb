@@ -615,8 +615,8 @@ Public Class frmMain
                         Else
                             Q = "DECLARE @qtaSingoli INT; DECLARE @giacenza INT; DECLARE @code NCHAR(16); DECLARE @utente NCHAR(16); select @utente = codoperatore from operatori where DENOMINAZIONE = 'amministratore'; "
                             Q &= "SELECT @giacenza = giacenza FROM REV_GIACENZE_PRODOTTI_ATTUALE WHERE CODPRODOTTO = '" & CodiceArticolo & "'; "
-                            Q &= "SET @qtaSingoli = (cast(@qtaSingoli as decimal(18,9)) + " & Giacenza & "); "
-                            Q = Q & "EXEC SP_REV_GIACENZE_PRODOTTI_STORICO_INSERT_FROM_GIACENZE '" & DB_RETAIL.Azienda & "',@utente,'" & CodiceArticolo & "',0," & Giacenza & ",0,20,'" & Now & "',0,1;"
+                            Q &= "SET @qtaSingoli = (cast(@giacenza as decimal(18,9)) + " & Giacenza & "); "
+                            Q = Q & "EXEC SP_REV_GIACENZE_PRODOTTI_STORICO_INSERT_FROM_GIACENZE '" & DB_RETAIL.Azienda & "',@utente,'" & CodiceArticolo & "',0,@qtaSingoli,0,20,'" & Now & "',0,1;"
                             DB.Execute(Q)
                         End If
                     End If
