@@ -42,7 +42,7 @@ Public Class ExcelRow
 
     Public ReadOnly Property Cells(ByVal Colonna As Integer) As ExcelCell
         Get
-            If Colonna < 0 OrElse Colonna >= Valori.Length OrElse IsDBNull(Valori(Colonna)) Then Return New ExcelCell(Nothing)
+            If Colonna >= Valori.Length Then Return New ExcelCell(Nothing)
             Return New ExcelCell(Valori(Colonna))
         End Get
     End Property

@@ -83,8 +83,6 @@ sealed class Interprete
                 var[m.Groups[1].Value] = new Variabile { Tipo = m.Groups[2].Value };
             else if ((m = Regex.Match(s, @"^SET\s+@(\w+)\s*=\s*(.+)$", Opz)).Success)
                 Assegna(var, m.Groups[1].Value, Sqlite("SELECT " + m.Groups[2].Value, var, null)?[0]);
-            else if (Regex.IsMatch(s, @"^SET\s", Opz))
-                continue;
             else if (Regex.IsMatch(s, @"^SELECT\s+@\w+\s*=", Opz))
             {
                 var nomi = new List<string>();
@@ -132,16 +130,15 @@ sealed class Interprete
         var legami = new List<(string Formale, string Chiamante)>();
         for (int i = 0; i < formali.Count; i++)
         {
-            var p = Regex.Match(formali[i], @"^@(\w+)\s+(.*?)(?:\s*=\s*(.*?))?(\s+OUT(?:PUT)?)?$", Opz);
+            var p = Regex.Match(formali[i], @"^@(\w+)\s+(.*?)(\s+OUT(?:PUT)?)?$", Opz);
             var nomeFormale = p.Groups[1].Value;
             var tipo = p.Groups[2].Value;
             int k = parametri.FindIndex(a => a.Nome.TrimStart('@').Equals(nomeFormale, StringComparison.OrdinalIgnoreCase));
             if (k < 0 && i < parametri.Count && (parametri[i].Nome == "" || parametri[i].Nome.StartsWith('#'))) k = i;
             object? valore = k >= 0 ? parametri[k].Valore
-                : p.Groups[3].Success ? Sqlite("SELECT " + p.Groups[3].Value, var, null)![0]
                 : throw new Exception($"Procedure or function '{nome}' expects parameter '@{nomeFormale}', which was not supplied.");
             var[nomeFormale] = new Variabile { Tipo = tipo, Valore = Converti(valore, tipo) };
-            if (p.Groups[4].Success && k >= 0 && parametri[k].Nome != "") legami.Add((nomeFormale, parametri[k].Nome));
+            if (p.Groups[3].Success && parametri[k].Nome != "") legami.Add((nomeFormale, parametri[k].Nome));
         }
         Esegui(m.Groups[2].Value, var, uscita);
         foreach (var (formale, chiamante) in legami) uscite[chiamante] = var[formale].Valore;

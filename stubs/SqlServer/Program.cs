@@ -255,13 +255,13 @@ static class Program
         Done(w, 0xFE, 0, 0, 0);
     }
 
-    /// <summary>A parameter's TYPE_INFO and value: integer, bit, float, decimal, money, datetime, (n)(var)char.</summary>
+    /// <summary>A parameter's TYPE_INFO and value: integer, bit, float, decimal, datetime, nvarchar, varchar.</summary>
     static object? Parametro(BinaryReader r)
     {
         byte tipo = r.ReadByte();
         switch (tipo)
         {
-            case 0x26 or 0x68 or 0x6D or 0x6E or 0x6F:
+            case 0x26 or 0x68 or 0x6D or 0x6F:
                 r.ReadByte();
                 int n = r.ReadByte();
                 if (n == 0) return null;
@@ -270,10 +270,8 @@ static class Program
                 {
                     0x26 => n switch { 1 => b[0], 2 => BitConverter.ToInt16(b), 4 => BitConverter.ToInt32(b), _ => BitConverter.ToInt64(b) },
                     0x68 => b[0] != 0 ? 1L : 0L,
-                    0x6D => n == 4 ? BitConverter.ToSingle(b) : BitConverter.ToDouble(b),
-                    0x6E => n == 4 ? BitConverter.ToInt32(b) / 10000m : ((long)BitConverter.ToInt32(b) << 32 | BitConverter.ToUInt32(b, 4)) / 10000m,
-                    _ => n == 4 ? new DateTime(1900, 1, 1).AddDays(BitConverter.ToUInt16(b)).AddMinutes(BitConverter.ToUInt16(b, 2))
-                        : new DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(b)).AddMilliseconds(BitConverter.ToUInt32(b, 4) * 10 / 3.0),
+                    0x6D => BitConverter.ToDouble(b),
+                    _ => new DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(b)).AddMilliseconds(BitConverter.ToUInt32(b, 4) * 10 / 3.0),
                 };
             case 0x6A or 0x6C:
                 r.ReadBytes(2);
@@ -283,8 +281,8 @@ static class Program
                 var cifre = r.ReadBytes(lunghezza - 1).Concat(new byte[17 - lunghezza]).ToArray();
                 var d = new decimal(BitConverter.ToInt32(cifre), BitConverter.ToInt32(cifre, 4), BitConverter.ToInt32(cifre, 8), segno == 0, (byte)scala);
                 return d;
-            case 0xE7 or 0xEF or 0xA7 or 0xAF:
-                var enc = tipo is 0xE7 or 0xEF ? Encoding.Unicode : Encoding.Latin1;
+            case 0xE7 or 0xA7:
+                var enc = tipo == 0xE7 ? Encoding.Unicode : Encoding.Latin1;
                 int max = r.ReadUInt16();
                 r.ReadBytes(5);
                 if (max != 0xFFFF)
