@@ -59,7 +59,6 @@ Public Class ExcelColumn
 
     Public ReadOnly Property Cells(ByVal Riga As Integer) As ExcelCell
         Get
-            If Riga >= Foglio.Rows.Count Then Return New ExcelCell(Nothing)
             Return Foglio.Rows(Riga).Cells(Indice)
         End Get
     End Property
