@@ -175,6 +175,7 @@ Public Class frmMain
             Exit Sub
         End If
         txtFileExcel.Text = DIALOGO.FileName
+        DB_WS = Nothing
     End Sub
 
     Private Sub btnCaricaDati_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCaricaDati.Click
@@ -227,6 +228,10 @@ Public Class frmMain
             CY = A(1).Trim
 
             IndexCol = CellIndex(DB_WS, CX, 0, 0)
+            If IndexCol = -1 Then
+                MsgBox("Colonna " & CX & " non trovata nel file excel!", MsgBoxStyle.Exclamation)
+                Exit Function
+            End If
 
             For IndexRows = RowStart To DB_WS.Rows.Count - 1
                 Dim ValoreCella As String = DB_WS.Rows(IndexRows).Cells(IndexCol).Value
@@ -249,9 +254,9 @@ Public Class frmMain
         Dim Tevo As String = ""
         Dim i As Integer = 0
 
-        For i = ColStart To Ws.Columns.Count
+        For i = ColStart To Ws.Columns.Count - 1
             Tevo = Ws.Rows(0).Cells(i).Value
-            If Tevo.Trim.ToLower = Valore.Trim.ToLower Then
+            If Not IsNothing(Tevo) AndAlso Tevo.Trim.ToLower = Valore.Trim.ToLower Then
                 Return i
             End If
         Next
@@ -396,7 +401,7 @@ Public Class frmMain
 
         Dim Articolo_Nuovo_InConf As Boolean = False
 
-        pbProgresso.Maximum = DT.Rows.Count - RigaInizio - 1
+        pbProgresso.Maximum = Math.Max(DT.Rows.Count - RigaInizio - 1, 0)
         pbProgresso.Value = 0
 
         For IDX = RigaInizio To DT.Rows.Count - 1
@@ -413,15 +418,15 @@ Public Class frmMain
             End If
             CodeFornitore = DR.Item("CODICE_FORNITORE")
 
-            Dim ValoreGiacenza As String = DR.Item("GIACENZA")
+            Dim ValoreGiacenza As String = DR.Item("GIACENZA").ToString
 
-            If IsDBNull(DR.Item("GIACENZA")) Or DR.Item("GIACENZA") = "NULL" Then
+            If IsDBNull(DR.Item("GIACENZA")) OrElse DR.Item("GIACENZA") = "NULL" Then
                 Giacenza = 0
             Else
                 If DR.Item("GIACENZA").trim = "" Then
                     Giacenza = 0
                 Else
-                    Giacenza = Convert.ToInt32(DR.Item("GIACENZA").replace(",", "."))
+                    Giacenza = Convert.ToDecimal(DR.Item("GIACENZA").replace(",", "."), Globalization.CultureInfo.InvariantCulture)
                 End If
             End If
 
@@ -524,9 +529,9 @@ Public Class frmMain
 
                     If chkAggPrzVendita.Checked Then
                         ''aggiorna prz vendita in listino corrente
-                        Q = "UPDATE ARTICOLI_LISTINI SET PREZZOVENDITA = " & Replace(PrezzoVendita, ",", ".") & " WHERE CODARTICOLO IN " & _
-                            "(SELECT A.CODARTICOLO FROM ARTICOLI_LISTINI A INNER JOIN LISTINI B ON A.CODLISTINO = B.CODLISTINO WHERE B.CORRENTE = 1 "
-                        Q &= "AND A.CODARTICOLO = '" & CodiceArticolo & "')"
+                        Q = "UPDATE ARTICOLI_LISTINI SET PREZZOVENDITA = " & Replace(PrezzoVendita, ",", ".") & " WHERE CODLISTINO IN " & _
+                            "(SELECT A.CODLISTINO FROM ARTICOLI_LISTINI A INNER JOIN LISTINI B ON A.CODLISTINO = B.CODLISTINO WHERE B.CORRENTE = 1 "
+                        Q &= "AND A.CODARTICOLO = '" & CodiceArticolo & "') AND CODARTICOLO = '" & CodiceArticolo & "'"
                         DB.Execute(Q)
                     End If
 
@@ -583,8 +588,10 @@ Public Class frmMain
                             If dtTempConf1.Rows.Count > 0 Then
                                 Dim CodiceConfezione2 As String = ""
                                 CodiceConfezione2 = dtTempConf1.Rows(0).Item("CODCONFEZIONE")
-                                Q = "UPDATE CONFEZIONI SET QUANTITA = " & ArticoliInConfezione & " WHERE CODCONFEZIONE = '" & CodiceConfezione2 & "'"
-                                DB.Execute(Q)
+                                If chkAggArtInConf.Checked Then
+                                    Q = "UPDATE CONFEZIONI SET QUANTITA = " & ArticoliInConfezione & " WHERE CODCONFEZIONE = '" & CodiceConfezione2 & "'"
+                                    DB.Execute(Q)
+                                End If
 
 
                                 If Not BarcodeConfezioni.Trim = "" Then
@@ -630,6 +637,7 @@ Public Class frmMain
                     End If
                 End If
             Else
+                Articolo_Nuovo_InConf = False
                 If ArticoliInConfezione.Trim = "" Or CDbl(ArticoliInConfezione.Trim) = 0 Then ''inserici solo un articolo
                     Q = "DECLARE @code NCHAR(16); DECLARE @utente NCHAR(16); select @utente = codoperatore from operatori where DENOMINAZIONE = 'amministratore'; "
                     Q &= "DECLARE @PROGID INT; SET @progid = (select max(count) + 1 from contatorearticoli); "

@@ -49,11 +49,27 @@ Public Class Importazione
     <Fact>
     Public Sub La_seconda_importazione_aggiorna_prezzi_e_aggiunge_i_barcode()
         Importa("listino.xls")
+        F.DB.Execute("INSERT INTO LISTINI VALUES ('1LI000002', 'LISTINO INGROSSO', 0); " &
+            "INSERT INTO ARTICOLI_LISTINI SELECT CODARTICOLO, '1LI000002', 1 FROM ARTICOLI_FORNITORI WHERE CODARTFORNITORE = 'F001'")
         Importa("listino2.xls")
         Assert.Equal("Articoli inseriti 0 Articoli aggiornati 3 Articoli scartati 0", F.lblAzione.Text)
+        Assert.Equal(1.0, Valore("SELECT PREZZOVENDITA FROM ARTICOLI_LISTINI WHERE CODLISTINO = '1LI000002'"))
         Assert.Equal({0.6, 1.5, 2L}, F.DB.QueryFirstRow("SELECT F.PREZZO, L.PREZZOVENDITA, (SELECT COUNT(*) FROM BARCODES_ARTICOLI B WHERE B.CODARTICOLO = F.CODARTICOLO) " &
             "FROM ARTICOLI_FORNITORI F JOIN ARTICOLI_LISTINI L ON L.CODARTICOLO = F.CODARTICOLO WHERE F.CODARTFORNITORE = 'F001'").ItemArray)
         Assert.Equal(3L, Valore("SELECT COUNT(*) FROM ANAARTICOLI"))
+    End Sub
+
+    <Fact>
+    Public Sub Celle_vuote_o_decimali_e_nuovi_articoli_in_confezione_dopo_un_barcode_aggiunto()
+        Importa("listino.xls")
+        Assert.Equal({"Procedere con l'importazione dei dati?", "Importazione completata!"}, Importa("listino3.xls"))
+        Assert.Equal("Articoli inseriti 1 Articoli aggiornati 2 Articoli scartati 0", F.lblAzione.Text)
+        Assert.Equal({4L, 6L, "8000000000097"}, F.DB.QueryFirstRow("SELECT G.GIACENZA, C.QUANTITA, B.CODEBARCODE FROM ARTICOLI_FORNITORI F " &
+            "JOIN REV_GIACENZE_PRODOTTI_ATTUALE G ON G.CODPRODOTTO = F.CODARTICOLO JOIN ARTICOLI_CONFEZIONI AC ON AC.CODARTICOLO = F.CODARTICOLO " &
+            "JOIN CONFEZIONI C ON C.CODCONFEZIONE = AC.CODCONFEZIONE JOIN BARCODES_CONFEZIONI B ON B.CODCONFEZIONE = C.CODCONFEZIONE " &
+            "WHERE F.CODARTFORNITORE = 'F004'").ItemArray)
+        Assert.Equal(10L, Valore("SELECT C.QUANTITA FROM ARTICOLI_FORNITORI F JOIN ARTICOLI_CONFEZIONI AC ON AC.CODARTICOLO = F.CODARTICOLO " &
+            "JOIN CONFEZIONI C ON C.CODCONFEZIONE = AC.CODCONFEZIONE WHERE F.CODARTFORNITORE = 'F002'"))
     End Sub
 
     <Fact>

@@ -99,6 +99,10 @@ Public Class Lavoro
             Assert.Equal({"F002", "Quaderno A4", "1", "2.5", "8000000000028", "10", "Pigna", "Cancelleria", "Scuola", "Rossi SRL", "0.2", "PZ", "PZ",
                 "10", "2", "8000000000998"}, Dati.Rows(1).ItemArray)
             Assert.Equal(DBNull.Value, Dati.Rows(2)("ARTICOLI_IN_CONFEZIONE"))
+            Dim Cis As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".cis")
+            File.WriteAllLines(Cis, {"Nome : DENOMINAZIONE"})
+            Clicca(F.btnCaricaConfigurazione, Cis)
+            Assert.Equal({"Colonna Nome non trovata nel file excel!"}, Clicca(F.btnCaricaDati))
         End Using
     End Sub
 End Class

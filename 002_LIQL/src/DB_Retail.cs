@@ -23,12 +23,13 @@ namespace LIQL
         /// <summary>
         /// Reads only the first row of the serverdb, utentedb and flags tables; a missing or empty
         /// table throws. Every call returns the same LIQL_DB instance with its connection fields
-        /// overwritten.
+        /// overwritten and its connection string made anew from them.
         /// </summary>
         public LIQL_DB InitDB(string FileImpostazioni)
         {
             try
             {
+                dstImpostazioni.Clear();
                 dstImpostazioni.ReadXml(FileImpostazioni);
                 drImpostazioni = dstImpostazioni.Tables["serverdb"].Rows[0];
                 _Server = Conversions.ToString(drImpostazioni["nome"]);
@@ -48,6 +49,7 @@ namespace LIQL
                 _LIQL.Database = _Database;
                 _LIQL.User = _User;
                 _LIQL.Password = _Password;
+                _LIQL.ConnectionString = "";
 
                 return _LIQL;
             }

@@ -197,6 +197,7 @@ namespace LIQL
             }
             catch (Exception ex)
             {
+                _Connessione?.Close();
                 throw ex;
             }
         }

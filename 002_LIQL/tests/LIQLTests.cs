@@ -52,6 +52,14 @@ namespace LIQL.Tests
             Assert.StartsWith("127.0.0.1,", DB.Server);
             Assert.Equal(new[] { "RETAIL", "sa", "retail" }, new[] { DB.Database, DB.User, DB.Password });
             Assert.Equal(new[] { "1", "1", "1" }, new[] { Retail.Radice, Retail.Azienda, Retail.CodPostazione });
+            DB.Query("SELECT 1");
+
+            var altro = Path.GetTempFileName();
+            File.WriteAllText(altro, File.ReadAllText(Server.Impostazioni).Replace("RETAIL<", "RETAIL2<").Replace("<azienda>1", "<azienda>2"));
+            Retail.InitDB(altro);
+            Assert.Equal(new[] { "RETAIL2", "2" }, new[] { DB.Database, Retail.Azienda });
+            DB.Query("SELECT 1");
+            Assert.Contains("database=RETAIL2;", DB.ConnectionString);
         }
 
         [Fact]
@@ -71,6 +79,11 @@ namespace LIQL.Tests
         {
             Assert.Equal(4, DB.Execute("INSERT INTO MARCHE (CODMARCA, DENOMINAZIONE) VALUES ('X1', 'A'); INSERT INTO MARCHE (CODMARCA, DENOMINAZIONE) VALUES ('X2', 'B'); " +
                 "SELECT * FROM MARCHE; UPDATE MARCHE SET ELIMINATO = 1 WHERE CODMARCA LIKE 'x%'"));
+
+            // A failed batch gives its connection back: with a pool of one, the next call still gets it.
+            DB.ConnectionString = $"server={DB.Server};database=RETAIL;uid=sa;pwd=retail;Max Pool Size=1;Connect Timeout=2";
+            Assert.Throws<SqlException>(() => DB.Execute("UPDATE NONESISTE SET A = 1"));
+            Assert.Equal(0, DB.Execute("UPDATE MARCHE SET ELIMINATO = 1 WHERE 1 = 0"));
         }
 
         [Fact]
