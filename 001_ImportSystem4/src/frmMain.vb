@@ -18,7 +18,7 @@ Public Class frmMain
     Private drTemp As DataRow
 
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Text = "ImportSystem v" & GetVersion()
         DB = DB_RETAIL.InitDB(FileImpostazioni)
         CaricaHeaderImport()
@@ -250,13 +250,12 @@ Public Class frmMain
 
     Private Function CellIndex(ByVal Ws As ExcelWorksheet, ByVal Valore As String, _
                                Optional ByVal Row As Integer = 0, Optional ByVal ColStart As Integer = 0) As Integer
-        Dim ColFind As Integer = 0
-        Dim Tevo As String = ""
+        Dim Intestazione As String = ""
         Dim i As Integer = 0
 
         For i = ColStart To Ws.Columns.Count - 1
-            Tevo = Ws.Rows(0).Cells(i).Value
-            If Not IsNothing(Tevo) AndAlso Tevo.Trim.ToLower = Valore.Trim.ToLower Then
+            Intestazione = Ws.Rows(0).Cells(i).Value
+            If Not IsNothing(Intestazione) AndAlso Intestazione.Trim.ToLower = Valore.Trim.ToLower Then
                 Return i
             End If
         Next
@@ -378,7 +377,7 @@ Public Class frmMain
 
         Dim CodiceArticolo As String = ""
         Dim Barcode As String = ""
-        Dim CodeFornitore As String = ""
+        Dim CodArtFornitore As String = ""
 
         Dim Giacenza As Integer = 0
 
@@ -416,9 +415,7 @@ Public Class frmMain
             Else
                 Barcode = DR.Item("BARCODE")
             End If
-            CodeFornitore = DR.Item("CODICE_FORNITORE")
-
-            Dim ValoreGiacenza As String = DR.Item("GIACENZA").ToString
+            CodArtFornitore = DR.Item("CODICE_FORNITORE")
 
             If IsDBNull(DR.Item("GIACENZA")) OrElse DR.Item("GIACENZA") = "NULL" Then
                 Giacenza = 0
@@ -489,7 +486,7 @@ Public Class frmMain
 
             ''controlla se l'articolo esiste tramite il codice fornitore cli associato
             If rdbControlloCodice.Checked Then
-                Q = "SELECT CODARTICOLO FROM ARTICOLI_FORNITORI WHERE CODARTFORNITORE = '" & DB.CorreggiApici(CodeFornitore.Trim) & "' AND ELIMINATO = 0"
+                Q = "SELECT CODARTICOLO FROM ARTICOLI_FORNITORI WHERE CODARTFORNITORE = '" & DB.CorreggiApici(CodArtFornitore.Trim) & "' AND ELIMINATO = 0"
             ElseIf rdbControlloDenominazioneArticolo.Checked Then
                 Q = "SELECT CODARTICOLO FROM ANAARTICOLI WHERE DENOMINAZIONE = '" & DB.CorreggiApici(Denominazione.Trim) & "' AND ELIMINATO = 0"
             End If
@@ -522,7 +519,7 @@ Public Class frmMain
                     ''qui vanno effettuati gli aggiornamenti
                     If chkAggPrzAcquisto.Checked Then
                         ''aggiorna prz acquisto in articoli fornitori
-                        Q = "UPDATE ARTICOLI_FORNITORI SET PREZZO = " & Replace(PrezzoAcquisto, ",", ".") & " WHERE CODARTFORNITORE = '" & DB.CorreggiApici(CodeFornitore.Trim) & "'"
+                        Q = "UPDATE ARTICOLI_FORNITORI SET PREZZO = " & Replace(PrezzoAcquisto, ",", ".") & " WHERE CODARTFORNITORE = '" & DB.CorreggiApici(CodArtFornitore.Trim) & "'"
                         DB.Execute(Q)
                     End If
 
@@ -642,7 +639,7 @@ Public Class frmMain
                     Q = "DECLARE @code NCHAR(16); DECLARE @utente NCHAR(16); select @utente = codoperatore from operatori where DENOMINAZIONE = 'amministratore'; "
                     Q &= "DECLARE @PROGID INT; SET @progid = (select max(count) + 1 from contatorearticoli); "
                     Q &= "EXECUTE SP_INSERT_ARTICOLI '" & DB_RETAIL.Radice & "','" & DB_RETAIL.Azienda & "',@progid,0,'False',@utente,'" & DB_RETAIL.Azienda & "','" & Now & "','" & DB.CorreggiApici(Denominazione) & "','" & DB.CorreggiApici(Denominazione) & "',"
-                    Q &= "'" & CodMarca & "','" & CodFornitore & "','" & DB.CorreggiApici(CodeFornitore.Trim) & "','',0,0,0," & Replace(Peso, ",", ".") & ",'',0,1,'" & DB.CorreggiApici(UMA) & "','" & DB.CorreggiApici(UMV) & "',0,'PEZZI','" & CodCategoria & "',"
+                    Q &= "'" & CodMarca & "','" & CodFornitore & "','" & DB.CorreggiApici(CodArtFornitore.Trim) & "','',0,0,0," & Replace(Peso, ",", ".") & ",'',0,1,'" & DB.CorreggiApici(UMA) & "','" & DB.CorreggiApici(UMV) & "',0,'PEZZI','" & CodCategoria & "',"
                     Q &= "'" & CodGruppo & "'," & Replace(PrezzoAcquisto, ",", ".") & "," & Replace(PrezzoVendita, ",", ".") & ",'" & DB.CorreggiApici(Barcode.Trim) & "'," & Giacenza & ",0,0,1,@code OUTPUT,0,0,1;"
                     Q &= "EXECUTE SP_INSERT_CONTATOREARTICOLI @progid; "
                     DB.Execute(Q)
@@ -652,17 +649,17 @@ Public Class frmMain
                     Q = "DECLARE @code NCHAR(16); DECLARE @utente NCHAR(16); select @utente = codoperatore from operatori where DENOMINAZIONE = 'amministratore'; "
                     Q &= "DECLARE @PROGID INT; SET @progid = (select max(count) + 1 from contatorearticoli); "
                     Q &= "EXECUTE SP_INSERT_ARTICOLI '" & DB_RETAIL.Radice & "','" & DB_RETAIL.Azienda & "',@progid,0,'True',@utente,'" & DB_RETAIL.Azienda & "','" & Now & "','" & DB.CorreggiApici(Denominazione) & "','" & DB.CorreggiApici(Denominazione) & "',"
-                    Q &= "'" & CodMarca & "','" & CodFornitore & "','" & DB.CorreggiApici(CodeFornitore.Trim) & "','',0,0,0," & Replace(Peso, ",", ".") & ",'',0,1,'" & DB.CorreggiApici(UMA) & "','" & DB.CorreggiApici(UMV) & "',0,'CONF','" & CodCategoria & "',"
+                    Q &= "'" & CodMarca & "','" & CodFornitore & "','" & DB.CorreggiApici(CodArtFornitore.Trim) & "','',0,0,0," & Replace(Peso, ",", ".") & ",'',0,1,'" & DB.CorreggiApici(UMA) & "','" & DB.CorreggiApici(UMV) & "',0,'CONF','" & CodCategoria & "',"
                     Q &= "'" & CodGruppo & "'," & Replace(PrezzoAcquisto, ",", ".") & "," & Replace(PrezzoVendita, ",", ".") & ",'" & DB.CorreggiApici(Barcode.Trim) & "'," & Giacenza & ",0," & GiacenzaConfezioni & ",1,@code OUTPUT,0,0,1;"
                     Q &= "EXECUTE SP_INSERT_CONTATOREARTICOLI @progid; "
                     DB.Execute(Q)
 
-                    CodiceArticolo = CodiceArticoloByCodArtForn(CodeFornitore.Trim)
+                    CodiceArticolo = CodiceArticoloByCodArtForn(CodArtFornitore.Trim)
 
                     Q = "DECLARE @codeConfezione NCHAR(16); DECLARE @code NCHAR(16); DECLARE @utente NCHAR(16); select @utente = codoperatore from operatori where DENOMINAZIONE = 'amministratore'; "
                     Q &= "DECLARE @PROGID INT; EXECUTE SP_SELECT_PROGID_CONFEZIONI @progId OUTPUT; "
                     Q &= "EXECUTE SP_INSERT_CONFEZIONI '" & DB_RETAIL.Radice & "','" & DB_RETAIL.Azienda & "',@progId,'CONF. " & DB.CorreggiApici(Denominazione) & " DA " & ArticoliInConfezione & "',"
-                    Q &= "'" & DB.CorreggiApici(CodeFornitore.Trim) & "CONF.',0,0,0,0,0,0,0,0,'" & CodFornitore & "',"
+                    Q &= "'" & DB.CorreggiApici(CodArtFornitore.Trim) & "CONF.',0,0,0,0,0,0,0,0,'" & CodFornitore & "',"
                     Q &= "0,0," & ArticoliInConfezione & ",'" & DB.CorreggiApici(BarcodeConfezioni.Trim) & "'," & GiacenzaConfezioni & "," & Replace(CDbl(PrezzoAcquisto) * CDbl(ArticoliInConfezione), ",", ".") & "," & Replace(CDbl(PrezzoVendita) * CDbl(ArticoliInConfezione), ",", ".") & ",0,1,@codeConfezione OUTPUT; "
                     Q &= "EXECUTE SP_INSERT_CONTATORECONFEZIONI @progId; "
                     Q &= "EXECUTE SP_INSERT_ARTICOLI_CONFEZIONI '" & DB_RETAIL.Radice & "','" & DB_RETAIL.Azienda & "','" & CodiceArticolo & "',@codeConfezione,'" & Now & "'; "
