@@ -232,9 +232,7 @@ namespace LIQL
             }
             catch (Exception ex)
             {
-                Exception Ecc;
-                Ecc = ex;
-                throw Ecc;
+                throw ex;
             }
         }
 
